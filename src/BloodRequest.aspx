@@ -21,7 +21,7 @@
     <form id="form1" runat="server">
     <asp:ScriptManager ID="ScriptManager1" runat="server">
     </asp:ScriptManager>
-    <asp:UpdatePanel ID="UPDpanel" runat="server" style="width: 100%; box-sizing: border-box; height: 100%;">
+    <asp:UpdatePanel ID="UPDpanel" runat="server">
         <ContentTemplate>
             <div class="BlackPanel  BlackBorder" style="width: 100%; height: 100%; padding: 0px; box-sizing: border-box;">
                 <div class="LGBorder RoundCornered LGShadow" style="border-bottom-left-radius: 6px; border-bottom-right-radius: 6px;
@@ -162,7 +162,7 @@
                       <tr>
                       <td colspan="4">
                           <div id="divRepeater" runat="server" style="overflow-y: auto; height: 150px; width: 100%; padding: 5px; color: Black; background: none;">
-                                                             <asp:UpdatePanel runat="server" ID="updPanel1" style="width: 100%; height: 100%; box-sizing: border-box">
+                                                             <asp:UpdatePanel runat="server" ID="updPanel1">
                                                                  <ContentTemplate>
                                                                      <div id="divItemSelection" class="LGBorder LGShadow" style="overflow: auto; width: 98%;">
                                                                          <input type="hidden" id="hdnMode" runat="server" />
@@ -256,7 +256,7 @@
                         <td colspan="4">
                         
                             <asp:Panel ID="PNLBleedingInfo" runat="server" CssClass="LGBorder LGShadow"
-                                                            Style="color: Black; width: 100%; box-sizing: border-box; padding: 5px; width: 100%">
+                                                            Style="color: Black; width: 100%; box-sizing: border-box; padding: 5px">
                                                             <table style="width: 100%">
                                                                 <tr>
                                                                     <td style="width:33%">
