@@ -57,12 +57,13 @@ Public Class FormClient
         Return Post(Values)
     End Function
 
-    Public Function Fields() As Dictionary(Of String, String)
+    ''' <summary>The fields a browser posts; disabled ones too when asked, to read the page.</summary>
+    Public Function Fields(Optional ByVal Disabled As Boolean = False) As Dictionary(Of String, String)
         Dim form As New Dictionary(Of String, String)
         For Each tag As Match In Regex.Matches(Html, "<input[^>]*>")
             Dim name = Attr(tag.Value, "name"), type = If(Attr(tag.Value, "type"), "text")
             If name Is Nothing OrElse {"image", "submit", "button"}.Contains(type) Then Continue For
-            If tag.Value.Contains("disabled=""disabled""") AndAlso type <> "hidden" Then Continue For
+            If Not Disabled AndAlso tag.Value.Contains("disabled=""disabled""") AndAlso type <> "hidden" Then Continue For
             If type = "checkbox" AndAlso Not tag.Value.Contains("checked=""checked""") Then Continue For
             form(name) = If(Attr(tag.Value, "value"), If(type = "checkbox", "on", ""))
         Next
@@ -77,28 +78,46 @@ Public Class FormClient
         Return form
     End Function
 
-    ''' <summary>The rendered name of the first input whose name ends with the given text.</summary>
+    ''' <summary>The rendered names that end with the given text, in page order.</summary>
+    Public Function FieldNames(ByVal Ending As String) As List(Of String)
+        Return Regex.Matches(Html, "name=""([^""]*)""").Select(Function(m) WebUtility.HtmlDecode(m.Groups(1).Value)).Where(Function(n) n.EndsWith(Ending)).ToList()
+    End Function
+
     Public Function FieldName(ByVal Ending As String) As String
-        Return Regex.Matches(Html, "name=""([^""]*)""").Select(Function(m) WebUtility.HtmlDecode(m.Groups(1).Value)).Last(Function(n) n.EndsWith(Ending))
+        Return FieldNames(Ending).Last()
     End Function
 
-    Public Function Value(ByVal Id As String) As String
-        Dim tag = Regex.Match(Html, "<input[^>]*id=""" & Regex.Escape(Id) & """[^>]*>")
-        Return If(Attr(tag.Value, "value"), "")
+    Public Function Value(ByVal Name As String) As String
+        Dim form = Fields(True)
+        Return If(form.ContainsKey(Name), form(Name), "")
     End Function
 
-    Public Function Checked(ByVal Id As String) As Boolean
-        Return Regex.Match(Html, "<input[^>]*id=""" & Regex.Escape(Id) & """[^>]*>").Value.Contains("checked=""checked""")
+    Public Function Checked(ByVal Name As String) As Boolean
+        Return Fields(True).ContainsKey(Name)
     End Function
 
-    ''' <summary>The listed component rows, as "name|type|pints" in screen order.</summary>
+    ''' <summary>The listed component rows, as "SL no:name|type|pints" in screen order.</summary>
     Public Function Rows() As List(Of String)
-        Dim result As New List(Of String)
-        For Each m As Match In Regex.Matches(Html, "id=""rptItemSelection_ctl(\d+)_hidSLno""[^>]*value=""([^""]*)""")
-            Dim prefix = "rptItemSelection_ctl" & m.Groups(1).Value & "_"
-            result.Add(m.Groups(2).Value & ":" & Value(prefix & "hidComponentName") & "|" & Value(prefix & "hidTypeName") & "|" & Value(prefix & "hidPints"))
-        Next
-        Return result
+        Dim form = Fields()
+        Return form.Keys.Where(Function(k) k.EndsWith("$hidSLno")).Select(Function(k) k.Substring(0, k.Length - 7)).
+            Select(Function(p) form(p & "hidSLno") & ":" & form(p & "hidComponentName") & "|" & form(p & "hidTypeName") & "|" & form(p & "hidPints")).ToList()
+    End Function
+
+    ''' <summary>Fills the footer entry of the component list, codes as the look-up puts them.</summary>
+    Public Function Footer(ByVal Component As String, ByVal ComponentCode As String, ByVal Type As String, ByVal TypeCode As String, ByVal Pints As String) As Dictionary(Of String, String)
+        Dim row = FieldName("$txtComponentName").Replace("txtComponentName", "")
+        Return New Dictionary(Of String, String) From {{row & "txtComponentName", Component}, {row & "txtComponentNamehideList", ComponentCode},
+            {row & "txtTypeName", Type}, {row & "txtTypeNamehideList", TypeCode}, {row & "txtPints", Pints}}
+    End Function
+
+    ''' <summary>Adds a component row through the footer's Add icon.</summary>
+    Public Function AddRow(ByVal Component As String, ByVal ComponentCode As String, ByVal Type As String, ByVal TypeCode As String, ByVal Pints As String) As String
+        Return Click(FieldName("$imgAdd"), Footer(Component, ComponentCode, Type, TypeCode, Pints))
+    End Function
+
+    ''' <summary>The warnings that the response shows through ShowError.</summary>
+    Public Function Warnings() As List(Of String)
+        Return Regex.Matches(Html, "ShowError\('Warning','([^']*)'\)").Select(Function(m) m.Groups(1).Value.Trim()).ToList()
     End Function
 
     Private Shared Function Attr(ByVal Tag As String, ByVal Name As String) As String
@@ -106,14 +125,14 @@ Public Class FormClient
         Return If(m.Success, WebUtility.HtmlDecode(m.Groups(1).Value), Nothing)
     End Function
 
-    Public Shared Function Scalar(ByVal Sql As String, ByVal ParamArray NameValues() As Object) As Object
+    Public Shared Function Scalar(ByVal Sql As String, ByVal ParamArray NameValues() As Object) As String
         Using conn As New NpgsqlConnection(Db)
             conn.Open()
             Using cmd As New NpgsqlCommand(Sql, conn)
                 For i = 0 To NameValues.Length - 1 Step 2
                     cmd.Parameters.AddWithValue(CStr(NameValues(i)), NameValues(i + 1))
                 Next
-                Return cmd.ExecuteScalar()
+                Return CStr(cmd.ExecuteScalar())
             End Using
         End Using
     End Function
