@@ -17,6 +17,7 @@ if [ ${#need[@]} -gt 0 ]; then
   DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${need[@]}" >/dev/null
 fi
 
+npm ci --no-audit --no-fund --loglevel=error
 dotnet build src/App.vbproj -nologo -v q
 
 # The database: a role and a database of their own, reached by password over 127.0.0.1.

@@ -12,6 +12,10 @@
     <link href="../CSS/EMRPatientRecord.css" rel="stylesheet" type="text/css" />
      <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet" />
     <link rel="stylesheet" type="text/css" href="../BloodBank/DTjsCss/jquery.datetimepicker.css" />
+    <script type="text/javascript" src="../jqueryui/js/jquery.min.js"></script>
+    <script type="text/javascript" src="../jqueryui/js/jquery-ui.min.js"></script>
+    <script type="text/javascript" src="../BloodBank/DTjsCss/jquery.datetimepicker.full.min.js"></script>
+    <script type="text/javascript" src="BloodRequest.js"></script>
     <%= Request("From") %>
 </head>
 <body>
@@ -230,7 +234,7 @@
                                                                         </td>
                                                                         <td align="left">
                                                                             <input type="hidden" id="hidFootItemSlno" runat="server" />
-                                                                                         <asp:ImageButton runat="server" ID="ImageBtnClear" Style="padding: 0px;margin-right: 5px;margin-top: 2px;" ImageUrl="../img/boxclose.png" CssClass="NewButton" ToolTip="Clear" CommandName="ClearRows" ></asp:ImageButton>
+                                                                                         <asp:ImageButton runat="server" ID="ImageBtnClear" Style="padding: 0px;margin-right: 5px;margin-top: 2px;" ImageUrl="../Img/boxclose.png" CssClass="NewButton" ToolTip="Clear" CommandName="ClearRows" ></asp:ImageButton>
                                                                             
                                                                         </td>
                                                                     </tr>

@@ -68,6 +68,13 @@ Public Class ComponentListTests
     End Sub
 
     <Fact>
+    Public Sub LookUpOffersComponentsAndRbcTypesWithTheirCodes()
+        Dim client As New FormClient
+        Assert.Contains("{""label"":""RBC"",""value"":""C01""}", client.Get("/src/BloodLookup.ashx?list=components"))
+        Assert.Contains("{""label"":""Washed"",""value"":""T03""}", client.Get("/src/BloodLookup.ashx?list=types"))
+    End Sub
+
+    <Fact>
     Public Sub ClearRowsEmptiesTheFooter()
         Dim client = OpenForm()
         Dim footer = client.Footer("FFP", "C02", "", "", "3")

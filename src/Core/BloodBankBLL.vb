@@ -76,6 +76,16 @@ Namespace Cylaza.Mediware.CAS.Core
             End Try
         End Function
 
+        ''' <summary>The blood components, for the form's look-up.</summary>
+        Public Function GetBloodComponents() As DataTable
+            Return DataAccess.GetTable("SELECT bcm_code AS code, bcm_desc AS name FROM component ORDER BY bcm_desc")
+        End Function
+
+        ''' <summary>The types of red blood cells, for the form's look-up.</summary>
+        Public Function GetRBCTypes() As DataTable
+            Return DataAccess.GetTable("SELECT bct_code AS code, bct_desc AS name FROM componenttype ORDER BY bct_desc")
+        End Function
+
         ''' <summary>
         ''' The bags issued to the patient by the hospital, with the request and issue times; an empty
         ''' BagNo lists them all.
