@@ -31,7 +31,7 @@ function setDateTimesANDconfirmations() {
         chkPregnancyHO: 'txtPregnancyHO', chkOthers: 'txtRequiredOther', chkBornYes: 'txtBornYes' }, function (box, remark) {
         $('#' + box).off('.form').on('change.form', function () {
             $('#' + remark).prop('disabled', !this.checked);
-        });
+        }).trigger('change.form');
     });
     $.each([['chkBornYes', 'chkBornNo'], ['chkStillYes', 'chkStillNo']], function (i, pair) {
         $('#' + pair[0] + ', #' + pair[1]).off('click.form').on('click.form', function () {
@@ -41,15 +41,16 @@ function setDateTimesANDconfirmations() {
         });
     });
     $('#btnRegClose').off('.form').on('click.form', function () { window.close(); });
-    lookUp('txtComponentName', 'components', function (item, row) {
-        var type = row.find('[name$="$txtTypeName"]');
-        type.prop('disabled', item.label.toUpperCase() !== 'RBC');
-        if (type.prop('disabled')) {
-            type.val('');
-            row.find('[name$="$txtTypeNamehideList"]').val('');
-        }
-    });
+    lookUp('txtComponentName', 'components', enableType);
     lookUp('txtTypeName', 'types');
+    enableType($('[name$="$txtComponentName"]').closest('tr'));
+}
+
+// The footer's Type field is open for RBC alone; for another component it is emptied.
+function enableType(row) {
+    var rbc = $.trim(row.find('[name$="$txtComponentName"]').val()).toUpperCase() === 'RBC';
+    row.find('[name$="$txtTypeName"]').prop('disabled', !rbc);
+    if (!rbc) row.find('[name$="$txtTypeName"], [name$="$txtTypeNamehideList"]').val('');
 }
 
 // A jQuery UI autocomplete on a footer field: the picked name goes in the field and its code in
@@ -66,7 +67,7 @@ function lookUp(field, list, picked) {
             var row = $(this).closest('tr');
             $(this).val(ui.item.label);
             row.find('[name$="$' + field + 'hideList"]').val(ui.item.value);
-            if (picked) picked(ui.item, row);
+            if (picked) picked(row);
             return false;
         }
     }).off('focus.form').on('focus.form', function () { $(this).autocomplete('search', $(this).val()); });
