@@ -103,7 +103,7 @@ Partial Class BloodBank_BloodRequest
                 RunScript("$('.CssIndication').attr('style', 'color: Navy; width: 90%;background-color:" + HttpUtility.JavaScriptStringEncode(indicationcolor) + "');", True)
             Else
                 indicationcolor = ""
-                RunScript("$('.CssIndication').attr('style', 'color: Navy; width: 90%;);", True)
+                RunScript("$('.CssIndication').attr('style', 'color: Navy; width: 90%;');", True)
             End If
         End If
 
