@@ -33,7 +33,7 @@ Public Class FormClient
     Public Function Post(ByVal Values As Dictionary(Of String, String)) As String
         Dim form = Fields()
         For Each pair In Values
-            If pair.Value Is Nothing Then form.Remove(pair.Key) Else form(pair.Key) = pair.Value
+            form(pair.Key) = pair.Value
         Next
         Dim action = WebUtility.HtmlDecode(Regex.Match(Html, "<form[^>]*action=""([^""]*)""").Groups(1).Value)
         Dim response = Http.PostAsync(New Uri(New Uri(Url), action), New FormUrlEncodedContent(form)).Result
