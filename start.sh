@@ -34,27 +34,30 @@ if [ "$(psql_admin "SELECT 1 FROM pg_database WHERE datname = 'bloodbank'")" != 
 fi
 
 # The site: a previous instance is stopped first.
-mkdir -p "$run/tmp"
+mkdir -p "$run/tmp" "$run/nginx"
 for f in "$run/fastcgi.pid" "$run/nginx.pid"; do
   [ -f "$f" ] && kill "$(cat "$f")" 2>/dev/null || true
   rm -f "$f"
 done
 sleep 1
+# nginx's workers run as this user, with temp folders of their own, apart from Mono's (run/tmp).
 cat > "$run/nginx.conf" <<CONF
+user $(id -un);
 worker_processes 1;
 pid $run/nginx.pid;
 error_log $run/nginx-error.log;
 events { worker_connections 64; }
 http {
   access_log $run/nginx-access.log;
-  client_body_temp_path $run/tmp;
-  fastcgi_temp_path $run/tmp;
+  client_body_temp_path $run/nginx;
+  fastcgi_temp_path $run/nginx;
   include /etc/nginx/mime.types;
   server {
     listen 127.0.0.1:$port;
     root $root;
     location / {
       fastcgi_pass 127.0.0.1:$((port + 1));
+      fastcgi_read_timeout 300s;
       include /etc/nginx/fastcgi_params;
       fastcgi_param PATH_INFO "";
       fastcgi_param SCRIPT_FILENAME \$document_root\$fastcgi_script_name;
@@ -67,13 +70,20 @@ PATH="$root/stubs:$PATH" TMPDIR="$run/tmp" MONO_IOMAP=all setsid nohup fastcgi-m
 echo $! > "$run/fastcgi.pid"
 nginx -c "$run/nginx.conf"
 
-# The first request compiles the page: wait for its answer.
+# The first request to a folder compiles its pages: wait for the form's and the sign-in page's answers.
 url="http://127.0.0.1:$port/src/BloodRequest.aspx"
-for _ in $(seq 1 120); do
-  code=$(curl -s -o /dev/null -w '%{http_code}' --max-time 120 "$url" || true)
-  case "$code" in 200|302) break ;; esac
-  sleep 2
+deadline=$((SECONDS + 600))
+for page in "$url" "http://127.0.0.1:$port/stubs/SignIn.aspx"; do
+  code=000
+  until [ "$code" = 200 ] || [ "$code" = 302 ]; do
+    if [ $SECONDS -gt $deadline ]; then
+      echo "The site did not answer $page (HTTP $code). The end of run/fastcgi.log:" >&2
+      tail -n 40 "$run/fastcgi.log" >&2
+      exit 1
+    fi
+    code=$(curl -s -o /dev/null -w '%{http_code}' --max-time 310 "$page" || true)
+    case "$code" in 200|302) ;; *) sleep 2 ;; esac
+  done
 done
-case "$code" in 200|302) ;; *) echo "The site did not answer (HTTP $code); see run/fastcgi.log" >&2; exit 1 ;; esac
 echo "The site is up. Blood Requisition Form for a sample patient (sign in with any user code and hospital H1):"
 echo "  $url?Pt_No=P0001&EditVal=&Cmodule=NS"
