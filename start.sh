@@ -77,8 +77,8 @@ for page in "$url" "http://127.0.0.1:$port/stubs/SignIn.aspx"; do
   code=000
   until [ "$code" = 200 ] || [ "$code" = 302 ]; do
     if [ $SECONDS -gt $deadline ]; then
-      echo "The site did not answer $page (HTTP $code). The end of run/fastcgi.log:" >&2
-      tail -n 40 "$run/fastcgi.log" >&2
+      echo "The site did not answer $page (HTTP $code). The end of its logs:" >&2
+      tail -n 40 "$run/fastcgi.log" "$run/nginx-error.log" >&2
       exit 1
     fi
     code=$(curl -s -o /dev/null -w '%{http_code}' --max-time 310 "$page" || true)
