@@ -47,8 +47,9 @@ Public Class BrowserTests
         Next
     End Sub
 
-    Private Function Message() As String
-        Return Wait.Until(Function(d) d.FindElements(By.CssSelector(".formMessage")).Select(Function(e) e.Text).FirstOrDefault(Function(t) t <> ""))
+    ''' <summary>The text of the first message shown that starts with the given text.</summary>
+    Private Function Message(Optional ByVal Start As String = "") As String
+        Return Wait.Until(Function(d) d.FindElements(By.CssSelector(".formMessage")).Select(Function(e) e.Text).FirstOrDefault(Function(t) t <> "" AndAlso t.StartsWith(Start)))
     End Function
 
     <Fact>
@@ -70,7 +71,7 @@ Public Class BrowserTests
         Driver.FindElement(By.Id("txtTransfusionRemarks")).SendKeys("None before")
         Driver.FindElement(By.Id("btnRegistration")).Click()
         Assert.Equal("Blood requisition saved.", Message())
-        Dim number = Wait.Until(Function(d) d.FindElements(By.CssSelector(".formMessage")).Select(Function(e) e.Text).FirstOrDefault(Function(t) t.StartsWith("Request number ")))
+        Dim number = Message("Request number ")
         Assert.Equal("P0002|2|None before", FormClient.Scalar("SELECT concat_ws('|', r.br_ptno, d.brd_pints, r.br_remarkpretransfuse) FROM bloodrequest r " &
             "JOIN bloodrequestdetl d USING (br_code, ho_code) WHERE r.br_code = @c AND d.bct_code = 'T03'", "c", number.Substring(15)))
     End Sub

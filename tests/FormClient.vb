@@ -18,9 +18,14 @@ Public Class FormClient
         Http = New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer()}) With {.Timeout = TimeSpan.FromMinutes(5)}
         If HoCode IsNot Nothing Then
             [Get]("/stubs/SignIn.aspx")
-            Post(New Dictionary(Of String, String) From {{"txtUserCode", "NURSE1"}, {"txtHoCode", HoCode}, {"btnSignIn", "Sign in"}})
+            SignIn(HoCode)
         End If
     End Sub
+
+    ''' <summary>Signs in on the sign-in page that is open, as nurse NURSE1 of the given hospital.</summary>
+    Public Function SignIn(ByVal HoCode As String) As String
+        Return Post(New Dictionary(Of String, String) From {{"txtUserCode", "NURSE1"}, {"txtHoCode", HoCode}, {"btnSignIn", "Sign in"}})
+    End Function
 
     Public Function [Get](ByVal Path As String) As String
         Dim response = Http.GetAsync(Site & Path).Result

@@ -43,7 +43,7 @@ Public Class OpenFormTests
         client.Get(Form & "NS")
         Assert.Contains("/stubs/SignIn.aspx?ReturnUrl=", client.Url)
         Assert.DoesNotContain("Anita Thomas", client.Html)
-        client.Post(New Dictionary(Of String, String) From {{"txtUserCode", "NURSE1"}, {"txtHoCode", "H1"}, {"btnSignIn", "Sign in"}})
+        client.SignIn("H1")
         Assert.Contains("/src/BloodRequest.aspx?Pt_No=P0001", client.Url)
         Assert.Equal("Anita Thomas", client.Value("txtPatientName"))
     End Sub
