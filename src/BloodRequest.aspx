@@ -14,7 +14,9 @@
     <link rel="stylesheet" type="text/css" href="../BloodBank/DTjsCss/jquery.datetimepicker.css" />
     <script type="text/javascript" src="../jqueryui/js/jquery.min.js"></script>
     <script type="text/javascript" src="../jqueryui/js/jquery-ui.min.js"></script>
-    <script type="text/javascript" src="../BloodBank/DTjsCss/jquery.datetimepicker.full.min.js"></script>
+    <script type="text/javascript" src="../BloodBank/DTjsCss/php-date-formatter.min.js"></script>
+    <script type="text/javascript" src="../BloodBank/DTjsCss/jquery.mousewheel.min.js"></script>
+    <script type="text/javascript" src="../BloodBank/DTjsCss/jquery.datetimepicker.min.js"></script>
     <script type="text/javascript" src="BloodRequest.js"></script>
     <%= Request("From") %>
 </head>

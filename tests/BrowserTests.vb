@@ -62,6 +62,7 @@ Public Class BrowserTests
         Footer("imgAdd").Click()
         Wait.Until(Function(d) d.FindElements(By.CssSelector("[name$='$hidComponentCode'][value='C01']")).Count = 1)
         PickDate("txtRequestedDT")
+        Dim requested = Driver.FindElement(By.Id("txtRequestedDT")).GetAttribute("value")
         PickDate("txtRequiredDT")
         Assert.Matches("^20/\d\d/\d{4} \d\d:\d\d:\d\d [AP]M$", Driver.FindElement(By.Id("txtRequiredDT")).GetAttribute("value"))
         Driver.FindElement(By.CssSelector("#DRPrequirementType option[value='R']")).Click()
@@ -72,7 +73,8 @@ Public Class BrowserTests
         Driver.FindElement(By.Id("btnRegistration")).Click()
         Assert.Equal("Blood requisition saved.", Message())
         Dim number = Message("Request number ")
-        Assert.Equal("P0002|2|None before", FormClient.Scalar("SELECT concat_ws('|', r.br_ptno, d.brd_pints, r.br_remarkpretransfuse) FROM bloodrequest r " &
+        Assert.Equal("P0002|2|None before|" & requested, FormClient.Scalar("SELECT concat_ws('|', r.br_ptno, d.brd_pints, r.br_remarkpretransfuse, " &
+            "to_char(r.br_requesteddt, 'DD/MM/YYYY HH12:MI:SS AM')) FROM bloodrequest r " &
             "JOIN bloodrequestdetl d USING (br_code, ho_code) WHERE r.br_code = @c AND d.bct_code = 'T03'", "c", number.Substring(15)))
     End Sub
 
