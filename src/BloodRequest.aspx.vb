@@ -114,7 +114,7 @@ Partial Class BloodBank_BloodRequest
             initializealldata()
         End If
 
-        If Request("EditVal").ToString.Trim.Length > 0 Then
+        If Not IsNothing(Request("EditVal")) AndAlso Request("EditVal").ToString.Trim.Length > 0 Then
             hidEditval.Value = Request("EditVal").ToString.Trim
         Else
             hidEditval.Value = ""

@@ -26,6 +26,10 @@ Public Class OpenFormTests
         Assert.Equal("", client.Value("txtdocregno"))
         Assert.Equal("", client.Value("txtRoom"))
         Assert.Contains("btnRegClose", client.Html)
+        ' Without EditVal in the query string the form still opens, with no edit flag.
+        client.Get("/src/BloodRequest.aspx?Pt_No=P0001&Cmodule=NS")
+        Assert.Equal("Anita Thomas", client.Value("txtPatientName"))
+        Assert.Equal("", client.Value("hidEditval"))
     End Sub
 
     <Fact>
