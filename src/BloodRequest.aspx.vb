@@ -625,24 +625,23 @@ Partial Class BloodBank_BloodRequest
             Dim objGenfun As New GenFunction
             Dim dtPatient As New DataTable
             Dim ReqBool As Boolean = False
-            Dim ReqCode As String = ""
+            Dim DateText As String = ""
 
             ' A Date set to Nothing is Date.MinValue. That value is sent only if the text is
             ' blank, which validation has already rejected.
-            Dim ReqDate As Date = Nothing
-            Dim ReqReqDate As Date = Nothing
+            Dim RequestedDate As Date = Nothing
+            Dim RequiredDate As Date = Nothing
             ' en-GB reads dates day first, matching the dd/MM/yyyy hh:mm:ss tt layout written into
             ' these fields in edit mode. So 05/03 is the 5th day of the third month. A value that
             ' cannot be parsed throws and is reported by the Catch below.
-            Dim Ethiopian_Culture As System.Globalization.DateTimeFormatInfo = System.Globalization.CultureInfo.CreateSpecificCulture("en-GB").DateTimeFormat
-            ReqCode = String.Format("{0}", txtRequestedDT.Value.Trim)
-            If ReqCode.Trim.Length > 0 Then
-                ReqDate = Convert.ToDateTime(ReqCode, Ethiopian_Culture)
+            Dim EnGBDateFormat As System.Globalization.DateTimeFormatInfo = System.Globalization.CultureInfo.CreateSpecificCulture("en-GB").DateTimeFormat
+            DateText = txtRequestedDT.Value.Trim
+            If DateText.Trim.Length > 0 Then
+                RequestedDate = Convert.ToDateTime(DateText, EnGBDateFormat)
             End If
-            ReqCode = ""
-            ReqCode = String.Format("{0}", txtRequiredDT.Value.Trim)
-            If ReqCode.Trim.Length > 0 Then
-                ReqReqDate = Convert.ToDateTime(ReqCode, Ethiopian_Culture)
+            DateText = txtRequiredDT.Value.Trim
+            If DateText.Trim.Length > 0 Then
+                RequiredDate = Convert.ToDateTime(DateText, EnGBDateFormat)
             End If
             BloodBankBloodRequestDto.BloodRequestCode = Nothing
             BloodBankBloodRequestDto.Patient = txtpatientID.Value.Trim
@@ -678,8 +677,8 @@ Partial Class BloodBank_BloodRequest
             End If
 
 
-            BloodBankBloodRequestDto.RequestedDT = ReqDate
-            BloodBankBloodRequestDto.RequiredDT = ReqReqDate
+            BloodBankBloodRequestDto.RequestedDT = RequestedDate
+            BloodBankBloodRequestDto.RequiredDT = RequiredDate
             ' "0" is the placeholder item and leaves the property unset. CChar keeps only the
             ' first character of the selected value.
             If Not DRPrequirementType.SelectedValue = "0" Then
