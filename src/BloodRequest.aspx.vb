@@ -574,10 +574,10 @@ Partial Class BloodBank_BloodRequest
             ' clicked. If the handler rejects the entry it shows its warning, but the save below
             ' still goes on with the rows already listed.
             If CType(rptItemSelection.Controls(rptItemSelection.Controls.Count - 1).Controls(0).FindControl("txtComponentName"), TextBox).Text <> "" Then
-                Dim k As ImageButton = rptItemSelection.Controls(rptItemSelection.Controls.Count - 1).Controls(0).FindControl("imgAdd")
-                Dim args As New CommandEventArgs(k.CommandName, k.CommandArgument)
-                Dim K2 As New RepeaterCommandEventArgs(rptItemSelection.Controls(rptItemSelection.Controls.Count - 1), k, args)
-                rptItemSelection_ItemCommand(k, K2)
+                Dim addButton As ImageButton = rptItemSelection.Controls(rptItemSelection.Controls.Count - 1).Controls(0).FindControl("imgAdd")
+                Dim args As New CommandEventArgs(addButton.CommandName, addButton.CommandArgument)
+                Dim addRowArgs As New RepeaterCommandEventArgs(rptItemSelection.Controls(rptItemSelection.Controls.Count - 1), addButton, args)
+                rptItemSelection_ItemCommand(addButton, addRowArgs)
             End If
 
             Dim Infok As Boolean = chkTransfusionInfo.Checked
