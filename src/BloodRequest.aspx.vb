@@ -278,13 +278,13 @@ Partial Class BloodBank_BloodRequest
             ' The history checkboxes and remark texts are captured here as posted. They are
             ' written back after the list is rebound, and resetCHKdisables then reapplies the
             ' matching enabled state to the remark fields.
-            Dim Infok As Boolean = chkTransfusionInfo.Checked
-            Dim reactionk As Boolean = chkTransfusionReaction.Checked
-            Dim pregnancyk As Boolean = chkPregnancyHO.Checked
+            Dim transfusionInfoChecked As Boolean = chkTransfusionInfo.Checked
+            Dim transfusionReactionChecked As Boolean = chkTransfusionReaction.Checked
+            Dim pregnancyHOChecked As Boolean = chkPregnancyHO.Checked
 
-            Dim trinames As String = txtTransfusionRemarks.Value
-            Dim reactionname As String = txtReactionRemarks.Value
-            Dim pregnancyhoNames As String = txtPregnancyHO.Value
+            Dim transfusionRemarks As String = txtTransfusionRemarks.Value
+            Dim reactionRemarks As String = txtReactionRemarks.Value
+            Dim pregnancyHORemarks As String = txtPregnancyHO.Value
             Dim DTitemselection As New DataTable
             Dim dr As DataRow
             Dim iCount As Integer = 0
@@ -403,12 +403,12 @@ Partial Class BloodBank_BloodRequest
                         ' before it can take focus.
                         rptItemSelection.Controls(rptItemSelection.Controls.Count - 1).Controls(0).FindControl("txtComponentName").Focus()
                         RunScript("setDateTimesANDconfirmations();", True)
-                        chkTransfusionInfo.Checked = Infok
-                        chkTransfusionReaction.Checked = reactionk
-                        chkPregnancyHO.Checked = pregnancyk
-                        txtTransfusionRemarks.Value = trinames
-                        txtReactionRemarks.Value = reactionname
-                        txtPregnancyHO.Value = pregnancyhoNames
+                        chkTransfusionInfo.Checked = transfusionInfoChecked
+                        chkTransfusionReaction.Checked = transfusionReactionChecked
+                        chkPregnancyHO.Checked = pregnancyHOChecked
+                        txtTransfusionRemarks.Value = transfusionRemarks
+                        txtReactionRemarks.Value = reactionRemarks
+                        txtPregnancyHO.Value = pregnancyHORemarks
                         Call resetCHKdisables()
                         RunScript("$('#rptItemSelection_txtComponentName').click();", False)
                         If Session("statusBaseControl").ToString() = "disabled" Then
@@ -446,13 +446,13 @@ Partial Class BloodBank_BloodRequest
                     DTitemselection.AcceptChanges()
                     rptItemSelection.DataSource = DTitemselection
                     rptItemSelection.DataBind()
-                    chkTransfusionInfo.Checked = Infok
-                    chkTransfusionReaction.Checked = reactionk
-                    chkPregnancyHO.Checked = pregnancyk
+                    chkTransfusionInfo.Checked = transfusionInfoChecked
+                    chkTransfusionReaction.Checked = transfusionReactionChecked
+                    chkPregnancyHO.Checked = pregnancyHOChecked
 
-                    txtTransfusionRemarks.Value = trinames
-                    txtReactionRemarks.Value = reactionname
-                    txtPregnancyHO.Value = pregnancyhoNames
+                    txtTransfusionRemarks.Value = transfusionRemarks
+                    txtReactionRemarks.Value = reactionRemarks
+                    txtPregnancyHO.Value = pregnancyHORemarks
 
                     Call resetCHKdisables()
                     RunScript("setDateTimesANDconfirmations();", True)
@@ -502,13 +502,13 @@ Partial Class BloodBank_BloodRequest
                     End If
                     RunScript("setDateTimesANDconfirmations();", True)
 
-                    chkTransfusionInfo.Checked = Infok
-                    chkTransfusionReaction.Checked = reactionk
-                    chkPregnancyHO.Checked = pregnancyk
+                    chkTransfusionInfo.Checked = transfusionInfoChecked
+                    chkTransfusionReaction.Checked = transfusionReactionChecked
+                    chkPregnancyHO.Checked = pregnancyHOChecked
 
-                    txtTransfusionRemarks.Value = trinames
-                    txtReactionRemarks.Value = reactionname
-                    txtPregnancyHO.Value = pregnancyhoNames
+                    txtTransfusionRemarks.Value = transfusionRemarks
+                    txtReactionRemarks.Value = reactionRemarks
+                    txtPregnancyHO.Value = pregnancyHORemarks
                     Call resetCHKdisables()
                     RunScript("$('#rptItemSelection_txtComponentName').focus();", True)
 
@@ -580,13 +580,13 @@ Partial Class BloodBank_BloodRequest
                 rptItemSelection_ItemCommand(addButton, addRowArgs)
             End If
 
-            Dim Infok As Boolean = chkTransfusionInfo.Checked
-            Dim reactionk As Boolean = chkTransfusionReaction.Checked
-            Dim pregnancyk As Boolean = chkPregnancyHO.Checked
+            Dim transfusionInfoChecked As Boolean = chkTransfusionInfo.Checked
+            Dim transfusionReactionChecked As Boolean = chkTransfusionReaction.Checked
+            Dim pregnancyHOChecked As Boolean = chkPregnancyHO.Checked
 
-            Dim trinames As String = txtTransfusionRemarks.Value
-            Dim reactionname As String = txtReactionRemarks.Value
-            Dim pregnancyhoNames As String = txtPregnancyHO.Value
+            Dim transfusionRemarks As String = txtTransfusionRemarks.Value
+            Dim reactionRemarks As String = txtReactionRemarks.Value
+            Dim pregnancyHORemarks As String = txtPregnancyHO.Value
 
 
             Dim Message As String = ""
@@ -607,13 +607,13 @@ Partial Class BloodBank_BloodRequest
                         RunScript("$('#rptItemSelection_txtTypeName').attr('placeholder', 'Type');$('#rptItemSelection_txtTypeName').css('color', 'black');", True)
                     End If
                     RunScript("setDateTimesANDconfirmations();", True)
-                    chkTransfusionInfo.Checked = Infok
-                    chkTransfusionReaction.Checked = reactionk
-                    chkPregnancyHO.Checked = pregnancyk
+                    chkTransfusionInfo.Checked = transfusionInfoChecked
+                    chkTransfusionReaction.Checked = transfusionReactionChecked
+                    chkPregnancyHO.Checked = pregnancyHOChecked
 
-                    txtTransfusionRemarks.Value = trinames
-                    txtReactionRemarks.Value = reactionname
-                    txtPregnancyHO.Value = pregnancyhoNames
+                    txtTransfusionRemarks.Value = transfusionRemarks
+                    txtReactionRemarks.Value = reactionRemarks
+                    txtPregnancyHO.Value = pregnancyHORemarks
                     Call resetCHKdisables()
                 End If
                 Exit Sub
