@@ -38,8 +38,6 @@ Partial Class BloodBank_BloodRequest
         Dim dt2 As New DataTable
 
         Dim dv As DataView
-        Dim FilterExpr As String = ""
-        dv = New DataView()
 
         'Load Patient Name 
         txtpatientID.Value = Request("Pt_No")
@@ -102,7 +100,6 @@ Partial Class BloodBank_BloodRequest
                 indicationcolor = CStr(dv.Item(0)("Rsc_Color"))
                 RunScript("$('.CssIndication').attr('style', 'color: Navy; width: 90%;background-color:" + HttpUtility.JavaScriptStringEncode(indicationcolor) + "');", True)
             Else
-                indicationcolor = ""
                 RunScript("$('.CssIndication').attr('style', 'color: Navy; width: 90%;');", True)
             End If
         End If
@@ -288,7 +285,6 @@ Partial Class BloodBank_BloodRequest
             Dim DTitemselection As New DataTable
             Dim dr As DataRow
             Dim iCount As Integer = 0
-            Dim TempPk As Integer = 0
             Dim EditBool As Boolean = False
             DTitemselection.Columns.Add("SLno")
             DTitemselection.Columns.Add("ComponentName")
@@ -350,7 +346,6 @@ Partial Class BloodBank_BloodRequest
                             dr("TypeCode") = CType((.Items(k)).FindControl("hidTypeCode"), HtmlInputHidden).Value
                             dr("TypeName") = CType((.Items(k)).FindControl("hidTypeName"), HtmlInputHidden).Value
                             dr("Pints") = CType((.Items(k)).FindControl("hidPints"), HtmlInputHidden).Value
-                            TempPk = CInt(dr("SLno"))
                             DTitemselection.Rows.Add(dr)
                         Next
                     End With
@@ -388,7 +383,6 @@ Partial Class BloodBank_BloodRequest
                         dr("TypeCode") = CType(.FindControl("txtTypeNamehideList"), HtmlInputHidden).Value
                         dr("TypeName") = CType(.FindControl("txtTypeName"), TextBox).Text
                         dr("Pints") = CType(.FindControl("txtPints"), TextBox).Text
-                        TempPk = CInt(dr("SLno"))
                         ' In update mode, dr is already a row of the table and its fields were
                         ' changed in place above. So the row is only added when its name is not
                         ' yet present.
@@ -622,8 +616,6 @@ Partial Class BloodBank_BloodRequest
             Dim BloodBankBloodRequestDto As New BloodBankBloodRequestDto
             Dim listBloodBankBloodRequestDETAILSDto As New List(Of BloodBankBloodRequestDETAILSDto)
             Dim bloodbankbll As New BloodBankBLL
-            Dim objGenfun As New GenFunction
-            Dim dtPatient As New DataTable
             Dim ReqBool As Boolean = False
             Dim DateText As String = ""
 
