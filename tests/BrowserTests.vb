@@ -2,7 +2,7 @@ Imports OpenQA.Selenium
 Imports OpenQA.Selenium.Chrome
 Imports OpenQA.Selenium.Support.UI
 
-''' <summary>J8 and J11 in headless Chromium: the look-up, the pickers, the messages, as a person uses them.</summary>
+''' <summary>In headless Chromium: the look-up, the pickers, the messages, as a person uses them.</summary>
 Public Class BrowserTests
     Implements IDisposable
 

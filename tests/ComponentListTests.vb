@@ -1,4 +1,4 @@
-''' <summary>J4 to J7: the component list's Add, Edit, Delete and Clear icons, and J3: a saved requisition.</summary>
+''' <summary>The component list's Add, Edit, Delete and Clear icons, and its look-up.</summary>
 Public Class ComponentListTests
     Private Const Form As String = "/src/BloodRequest.aspx?Pt_No=P0001&EditVal=&Cmodule=NS"
 

@@ -1,4 +1,4 @@
-''' <summary>J1 and J2: opening the form for an admitted patient, behind the session check.</summary>
+''' <summary>Opening the form for an admitted patient, behind the session check.</summary>
 Public Class OpenFormTests
     Private Const Form As String = "/src/BloodRequest.aspx?Pt_No=P0001&EditVal=&Cmodule="
 

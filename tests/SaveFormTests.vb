@@ -1,6 +1,6 @@
 Imports System.IO
 
-''' <summary>J9 and J10: saving and clearing the requisition, and J3: opening a saved one for edit.</summary>
+''' <summary>Saving and clearing the requisition, and opening a saved one for edit.</summary>
 Public Class SaveFormTests
     Private Const Form As String = "/src/BloodRequest.aspx?Pt_No=P0001&EditVal=&Cmodule=NS"
 
@@ -86,7 +86,7 @@ Public Class SaveFormTests
         otherHospital.Get(Form & "&reqno=" & number)
         Assert.Empty(otherHospital.Rows())
         Assert.Equal("", otherHospital.Value("txtRequestedDT"))
-        ' Saving it there is refused by the data layer, which logs why (J12).
+        ' Saving it there is refused by the data layer, which logs why.
         otherHospital.AddRow("FFP", "C02", "", "", "1")
         otherHospital.PostBack("btnRegistration", Filled())
         Assert.Contains("ShowError('Warning','Sorry, Unable to save...Something went wrong ');", otherHospital.Html)
